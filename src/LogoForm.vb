@@ -663,6 +663,8 @@ Err_Catch:
 
             '「cboSelFile_SelectedIndexChanged」が処理されるようにペイントをOn/Off
             LocalProc = False
+            ' Mono raises SelectedIndexChanged only when the index changes, so it passes -1 first.
+            cboSelFile.SelectedIndex = -1
             cboSelFile.SelectedIndex = 0
         Else
             Call DeleteViewImage()
@@ -1144,7 +1146,7 @@ Err_Catch:
         sts = True
         ' File number 1 is shared by CheckInterlacePng, CheckInterlaceGif and SkipSblkLength, so
         ' none of them may run while another holds it open.
-        FileOpen(1, LCase(fname), OpenMode.Binary, OpenAccess.Read)
+        FileOpen(1, fname, OpenMode.Binary, OpenAccess.Read)
         ' FileGet positions are 1-based, so position 29 is byte 28 of the PNG. That is the 8-byte
         ' signature, the 4-byte chunk length, the 4-byte IHDR type, then 12 bytes into IHDR (width
         ' 4, height 4, bit depth, colour type, compression, filter), which lands on the interlace
@@ -1209,7 +1211,7 @@ L_NonInterlace:
         ' Unlike the PNG check, read errors and unknown blocks count as non-interlaced here.
         sts = False
         point = 1
-        FileOpen(1, LCase(fname), OpenMode.Binary, OpenAccess.Read)
+        FileOpen(1, fname, OpenMode.Binary, OpenAccess.Read)
         ' Position 11 is the packed byte of the logical screen descriptor, after the 6-byte header
         ' and 2 bytes each of width and height. point then moves to byte 14, just past header and
         ' descriptor, and on past any global colour table.
@@ -1368,13 +1370,13 @@ L_NonInterlace:
                     End If
 
                     ReDim data(Ret - 1)
-                    Marshal.Copy(bitsptr, data, 0, data.Length - 1)
+                    Marshal.Copy(bitsptr, data, 0, data.Length)
 
                     ' The first 13 bytes of the result are dropped before the rest replaces the
                     ' .bmp temp file. A Ret below 13 makes this ReDim bound less than -1, which
                     ' throws.
                     ReDim logoData(Ret - 1 - 13)
-                    Array.Copy(data, 13, logoData, 0, logoData.Length - 1)
+                    Array.Copy(data, 13, logoData, 0, logoData.Length)
                     ' From here on the .bmp temp holds makelogo output, not the bitmap
                     ' SaveImageFile wrote. GetLogoFName, the size check and the transfer all read
                     ' this file.
