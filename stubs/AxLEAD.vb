@@ -134,7 +134,7 @@ Namespace Global.AxLEADLib
                 Case &H47
                     InfoFormat = FILE_GIF
                     InfoBits = (data(10) And 7) + 1
-                    InfoAnimation = img.GetFrameCount(FrameDimension.Time) > 1
+                    InfoAnimation = img.GetFrameCount(New FrameDimension(img.FrameDimensionsList(0))) > 1
                 Case &HFF
                     ' The start-of-frame marker: precision times components, and whether the
                     ' frame is progressive (SOF2, SOF6, SOF10, SOF14).

@@ -25,6 +25,7 @@ Public Class Harness
     Public FileToOpen As String
     Public OnDialog As Action(Of Form)
     Private WithEvents m_Timer As New System.Windows.Forms.Timer
+    Private m_DialogTicks As Integer = 0
 
     Shared Sub New()
         ' The options file goes under this folder instead of the user's.
@@ -120,6 +121,12 @@ Public Class Harness
                 Messages.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                 f.Close()
             ElseIf f.GetType().Name = "DialogForm" AndAlso f.Visible AndAlso FileToOpen IsNot Nothing Then
+                ' Mono's file dialog hangs when it closes while it still makes thumbnails.
+                m_DialogTicks += 1
+                If m_DialogTicks < 10 Then
+                    Continue For
+                End If
+                m_DialogTicks = 0
                 CType(FileDialogPart("fileNameComboBox"), ComboBox).Text = FileToOpen
                 FileToOpen = Nothing
                 CType(FileDialogPart("openSaveButton"), Button).PerformClick()
