@@ -230,11 +230,11 @@ Public Class LogoDialogTests
     <Fact>
     Public Sub InterlaceChecks_ReadTheFlagsOfPngAndGifFiles()
         Using h As New Harness()
-            Assert.True(h.Logo.CheckInterlacePng(Harness.DataFile("interlaced.png", "Interlaced.PNG")))
-            Assert.False(h.Logo.CheckInterlacePng(Harness.DataFile("plain.png", "Plain.PNG")))
-            Assert.True(h.Logo.CheckInterlaceGif(Harness.DataFile("interlaced.gif", "Interlaced.GIF")))
+            Assert.True(h.Logo.CheckInterlacePng(Harness.DataFile("interlaced.png", "Interlaced-Check.PNG")))
+            Assert.False(h.Logo.CheckInterlacePng(Harness.DataFile("plain.png", "Plain-Check.PNG")))
+            Assert.True(h.Logo.CheckInterlaceGif(Harness.DataFile("interlaced.gif", "Interlaced-Check.GIF")))
             ' Its frames follow an application and a graphic control extension.
-            Assert.False(h.Logo.CheckInterlaceGif(Harness.DataFile("animated.gif", "Animated.GIF")))
+            Assert.False(h.Logo.CheckInterlaceGif(Harness.DataFile("animated.gif", "Animated-Check.GIF")))
         End Using
     End Sub
 
