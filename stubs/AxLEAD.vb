@@ -340,7 +340,10 @@ Namespace Global.AxLEADLib
             End If
             For i = 0 To pixels.Length - 1
                 If Not index.ContainsKey(pixels(i)) Then
-                    index.Add(pixels(i), Nearest(palette, pixels(i)))
+                    ' The nearest colour of the cube is the nearest step of each channel.
+                    Dim c As Color = Color.FromArgb(pixels(i))
+                    index.Add(pixels(i), If(bits = 8, ((c.R * 5 + 127) \ 255) * 42 + ((c.G * 6 + 127) \ 255) * 6 + (c.B * 5 + 127) \ 255, _
+                                            Nearest(palette, pixels(i))))
                 End If
                 indexed(i) = CByte(index(pixels(i)))
             Next

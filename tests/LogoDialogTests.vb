@@ -132,6 +132,13 @@ Public Class LogoDialogTests
                 h.Logo.cmbFormat.SelectedIndex = i
                 Dim data As Byte() = File.ReadAllBytes(h.LogoFile())
                 Dim text As String = h.Logo.cmbFormat.Items(i).ToString()
+                If i > 1 Then
+                    ' Past 2 and 16 colours, the colours stay near the source's (160, 150, 140).
+                    Using img As New Bitmap(New MemoryStream(data))
+                        Dim c As Color = img.GetPixel(40, 30)
+                        Assert.True(Math.Abs(c.R - 160) + Math.Abs(c.G - 150) + Math.Abs(c.B - 140) < 64, text & ": " & c.ToString())
+                    End Using
+                End If
                 Assert.Equal(data.Length & " " & Harness.Strings.GetString("LOGO_WIN6"), h.Logo.lblTransSizeD.Text)
                 If text.StartsWith("BMP") Then
                     ' Bits per pixel of the bitmap header: 1, 4, 8 and 24 in list order.
