@@ -68,8 +68,15 @@ Public Class MainControlForm
         m_LogoForm = Nothing
     End Sub
 
+    ''' <summary>
+    ''' The dialog closes first, so that its history is kept; while it refuses (during a transfer),
+    ''' the main window stays open too.
+    ''' </summary>
     Private Sub MainControlForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
-        If m_LogoTransProcessing Then
+        If m_LogoForm IsNot Nothing Then
+            m_LogoForm.Close()
+        End If
+        If m_LogoForm IsNot Nothing Then
             e.Cancel = True
         End If
     End Sub

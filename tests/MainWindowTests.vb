@@ -22,7 +22,8 @@ Public Class MainWindowTests
             ' Until the projector has it, the dialog is disabled and won't close.
             Assert.False(h.Logo.Enabled)
             h.Logo.Close()
-            Assert.True(h.Logo.Visible)
+            h.Main.Close()
+            Assert.True(h.Logo.Visible AndAlso h.Main.Visible)
             h.WaitFor(Function() h.Logo.Enabled)
 
             Assert.Equal(File.ReadAllBytes(fname), File.ReadAllBytes(Received("logo.bin")))
@@ -129,9 +130,14 @@ Public Class MainWindowTests
         Dim second As String = Harness.MakeImage("second.png", 20, 20, ImageFormat.Png)
         Using h As New Harness()
             h.Open(first)
-            h.Open(second)
             h.Logo.cmdCancel.PerformClick()
             Assert.Empty(h.Main.OwnedForms)
+            CType(h.Main.Controls("btnLogo"), Button).PerformClick()
+            h.Logo = CType(h.Main.OwnedForms(0), LogoForm)
+            h.Open(second)
+            ' Closing the main window closes the dialog first.
+            h.Main.Close()
+            Assert.False(h.Main.Visible)
         End Using
         Dim kept As New AppControlInfo
         kept.Load()
