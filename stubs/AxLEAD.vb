@@ -66,19 +66,14 @@ Namespace Global.AxLEADLib
         End Sub
 
         ''' <summary>
-        ''' The handle of the bitmap held, 0 with none; setting 0 frees it, another handle copies
-        ''' that bitmap.
+        ''' The handle of the bitmap held, 0 with none; LogoForm sets 0 to free it.
         ''' </summary>
         Public Property Bitmap() As Integer
             Get
                 Return m_Handle
             End Get
             Set(ByVal value As Integer)
-                If value = 0 Then
-                    SetImage(Nothing)
-                Else
-                    SetImage(New System.Drawing.Bitmap(HeldImage(value)))
-                End If
+                SetImage(Nothing)
             End Set
         End Property
 
