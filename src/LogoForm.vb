@@ -1332,9 +1332,9 @@ L_NonInterlace:
                     Dim pic As System.Windows.Forms.PictureBox = New System.Windows.Forms.PictureBox()
                     ' The stream is closed right after decoding so the same path can be
                     ' overwritten at the end of this branch.
-                    Dim fs As New FileStream(LogoTempFName & ".bmp", FileMode.Open, FileAccess.Read)
-                    pic.Image = System.Drawing.Image.FromStream(fs)
-                    fs.Close()
+                    Using fs As New FileStream(LogoTempFName & ".bmp", FileMode.Open, FileAccess.Read)
+                        pic.Image = System.Drawing.Image.FromStream(fs)
+                    End Using
 
                     Dim imgWidth As Integer = pic.Image.Width
                     Dim imgHeight As Integer = pic.Image.Height
@@ -1358,6 +1358,8 @@ L_NonInterlace:
                             Marshal.WriteByte(bitsptr, imgWidth * 4 * y + x * 4 + 3, pixColor.A)
                         Next
                     Next
+                    pic.Image.Dispose()
+                    pic.Dispose()
 
                     ColorCnt = countcolor(bitsptr, imgWidth, imgHeight)
                     ' Images that countcolor reports as exactly two colours go through makelogo2,
@@ -1371,6 +1373,7 @@ L_NonInterlace:
 
                     ReDim data(Ret - 1)
                     Marshal.Copy(bitsptr, data, 0, data.Length)
+                    Marshal.FreeHGlobal(bitsptr)
 
                     ' The first 13 bytes of the result are dropped before the rest replaces the
                     ' .bmp temp file. A Ret below 13 makes this ReDim bound less than -1, which

@@ -207,6 +207,22 @@ Public Class LogoDialogTests
 
             h.Logo.cboSelFile.SelectedIndex = 1
             Assert.Equal(New Byte() {1, 255, 0, 0, 1, 0, 255, 0, 1, 0, 0, 255}, File.ReadAllBytes(h.LogoFile()))
+
+            ' Each conversion frees the 1 MB of pixels it hands to logo.dll for a 512 x 512 image:
+            ' twenty more conversions keep the memory in use within a few MB.
+            h.Logo.cboSelFile.Items.Add(Harness.MakeImage("big.png", 512, 512, ImageFormat.Png))
+            Dim used As Func(Of Long) = Function()
+                                            GC.Collect()
+                                            GC.WaitForPendingFinalizers()
+                                            Return Process.GetCurrentProcess().WorkingSet64
+                                        End Function
+            Dim before As Long
+            For i As Integer = 0 To 20
+                h.Logo.cboSelFile.SelectedIndex = 2
+                h.Logo.cboSelFile.SelectedIndex = 0
+                If i = 0 Then before = used()
+            Next
+            Assert.InRange(used() - before, Long.MinValue, 10000000)
         End Using
     End Sub
 
