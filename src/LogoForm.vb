@@ -99,7 +99,7 @@ Public Class LogoForm
     ''' &amp;H10000 = 65536 bytes, the size ceiling with run-length encoding; the other limits
     ''' derive from it.
     ''' </summary>
-    Private Const MAX_RUNlENGTHENCODING_LOGO_SIZE As Integer = &H10000
+    Private Const MAX_RUNLENGTHENCODING_LOGO_SIZE As Integer = &H10000
     ''' <summary>
     ''' Logo sides must be multiples of this under the MultipleTwo restriction.
     ''' </summary>
@@ -748,14 +748,14 @@ Err_Catch:
 
         fsize = GetImageFileSize(fname)
         If Profile.Func.UseLogoRunLengthEncoding Then
-            MaxImageSize = MAX_RUNlENGTHENCODING_LOGO_SIZE
+            MaxImageSize = MAX_RUNLENGTHENCODING_LOGO_SIZE
         Else
             ' Same limits as DispTransImageFileSize (65536, 65532 or 262140 bytes); keep both in
             ' step.
             If Profile.SubFunc.LogoSupportImageSize = LogoSupportImageSize.SizeLimit64k Then
-                MaxImageSize = MAX_RUNlENGTHENCODING_LOGO_SIZE - 4
+                MaxImageSize = MAX_RUNLENGTHENCODING_LOGO_SIZE - 4
             Else
-                MaxImageSize = (MAX_RUNlENGTHENCODING_LOGO_SIZE * 4) - 4
+                MaxImageSize = (MAX_RUNLENGTHENCODING_LOGO_SIZE * 4) - 4
             End If
         End If
         If fsize > MaxImageSize Then
@@ -941,12 +941,12 @@ Err_Catch:
         ' These limits must match cmdTrans_Click: 65536 bytes with run-length encoding, 65532 with
         ' the 64k limit, otherwise 262144 - 4 = 262140.
         If Profile.Func.UseLogoRunLengthEncoding Then
-            MaxImageSize = MAX_RUNlENGTHENCODING_LOGO_SIZE
+            MaxImageSize = MAX_RUNLENGTHENCODING_LOGO_SIZE
         Else
             If Profile.SubFunc.LogoSupportImageSize = LogoSupportImageSize.SizeLimit64k Then
-                MaxImageSize = MAX_RUNlENGTHENCODING_LOGO_SIZE - 4
+                MaxImageSize = MAX_RUNLENGTHENCODING_LOGO_SIZE - 4
             Else
-                MaxImageSize = (MAX_RUNlENGTHENCODING_LOGO_SIZE * 4) - 4
+                MaxImageSize = (MAX_RUNLENGTHENCODING_LOGO_SIZE * 4) - 4
             End If
         End If
         If fsize > MaxImageSize Then
