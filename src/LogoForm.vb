@@ -282,10 +282,10 @@ Public Class LogoForm
         fraLogoProc.Text = ""
         lblTransSizeD.Text = ""
 
-        ' Without run-length encoding, the Gif support type offers only JPEG; otherwise the full
+        ' Without run-length encoding, the Jpeg support type offers only JPEG; otherwise the full
         ' list. The order of the Add calls sets the combo order.
         If Not Profile.Func.UseLogoRunLengthEncoding _
-                AndAlso Profile.Func.LogoSupportImageType = ImageSupportType.Gif Then
+                AndAlso Profile.Func.LogoSupportImageType = ImageSupportType.Jpeg Then
             itm = New ComboItem( _
                     m_Resources.GetString("RES_12107"), JPG_COMMP_STANDARD)
             cmbFormat.Items.Add(itm)
@@ -1275,12 +1275,12 @@ L_NonInterlace:
     End Function
 
     ''' <summary>
-    ''' Support by LogoSupportImageType: Gif rejects BMP, Bmp rejects JPEG, and PNG and GIF pass
-    ''' only for GifPng. So the Gif type passes only JPEG among these four checks, matching the
+    ''' Support by LogoSupportImageType: Jpeg rejects BMP, Bmp rejects JPEG, and PNG and GIF pass
+    ''' only for GifPng. So the Jpeg type passes only JPEG among these four checks, matching the
     ''' JPEG-only list LogoForm_Load builds for it without run-length encoding.
     ''' </summary>
     Public Function IsPjSupportBMP() As Boolean
-        If Profile.Func.LogoSupportImageType = ImageSupportType.Gif Then
+        If Profile.Func.LogoSupportImageType = ImageSupportType.Jpeg Then
             Return False
         End If
         Return True

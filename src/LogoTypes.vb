@@ -1,11 +1,11 @@
 ''' <summary>
 ''' The codes of ProfileFunctions.LogoSupportImageType that LogoForm tests: Bmp takes only bitmaps,
-''' GifPng every format and Gif only JPEG (see IsPjSupportBMP and the other support checks).
+''' GifPng every format and Jpeg only JPEG (see IsPjSupportBMP and the other support checks).
 ''' </summary>
 Public Enum ImageSupportType As Integer
     Bmp = ProfileFunctions.LogoSupportImageTypeVal.OnlyBitmap
     GifPng = ProfileFunctions.LogoSupportImageTypeVal.ALL
-    Gif = ProfileFunctions.LogoSupportImageTypeVal.OnlyJpeg
+    Jpeg = ProfileFunctions.LogoSupportImageTypeVal.OnlyJpeg
 End Enum
 
 ''' <summary>

@@ -50,9 +50,9 @@ Public Class LogoDialogTests
     <InlineData("grey.jpg", ImageSupportType.GifPng, False)>
     <InlineData("bitmap.jpg", ImageSupportType.GifPng, False)>
     <InlineData("bitmap.bmp", ImageSupportType.GifPng, True)>
-    <InlineData("bitmap.bmp", ImageSupportType.Gif, False)>
+    <InlineData("bitmap.bmp", ImageSupportType.Jpeg, False)>
     <InlineData("plain.png", ImageSupportType.GifPng, True)>
-    <InlineData("plain.png", ImageSupportType.Gif, False)>
+    <InlineData("plain.png", ImageSupportType.Jpeg, False)>
     <InlineData("interlaced.png", ImageSupportType.GifPng, False)>
     <InlineData("plain.gif", ImageSupportType.GifPng, True)>
     <InlineData("interlaced.gif", ImageSupportType.GifPng, False)>

@@ -62,12 +62,12 @@ Public Class StartTests
 
     <Fact>
     Public Sub Profile_SetsTheLogoButtonAndTheFormatList()
-        Using h As New Harness(Sub(p) p.Func.LogoSupportImageType = ImageSupportType.Gif)
+        Using h As New Harness(Sub(p) p.Func.LogoSupportImageType = ImageSupportType.Jpeg)
             Assert.Equal(New String() {"RES_12107", "RES_12108", "RES_12109"}.Select(Function(k) Harness.Strings.GetString(k)), _
                          h.Logo.cmbFormat.Items.Cast(Of Object).Select(Function(i) i.ToString()))
         End Using
         Using h As New Harness(Sub(p)
-                                   p.Func.LogoSupportImageType = ImageSupportType.Gif
+                                   p.Func.LogoSupportImageType = ImageSupportType.Jpeg
                                    p.Func.UseLogoRunLengthEncoding = True
                                End Sub)
             Assert.Equal(10, h.Logo.cmbFormat.Items.Count)
