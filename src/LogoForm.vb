@@ -1049,7 +1049,7 @@ Err_Catch:
                     ' non-progressive file with a jpg or jpeg extension, and the support check
                     ' after it can still reject it.
                     chkResult = -1
-                    If SelPicInfo.nBits = 24 And _
+                    If SelPicInfo.nBits = PALETTE_FULLCOLOR And _
                        SelPicInfo.nCompress <> "Progressive JPEG" And _
                        (fext = "jpg" Or fext = "jpeg") Then
                         chkResult = 0
@@ -1572,56 +1572,45 @@ L0:
             Return -1
         End If
         ' ChgType takes the 1 to 10 format constants declared above; any other value leaves
-        ' format, bits and option at 0. option_val for the JPEG cases equals the matching COMMP_
-        ' constant.
+        ' format, bits and option at 0.
         Select Case ChgType
-            Case 1
-                '           GIF_256COLORS           2           256
+            Case GIF_256COLORS
                 file_format = 2
                 file_bit = PALETTE_256COLOR
                 option_val = -1
-            Case 2
-                '           PNG_256COLORS           75          256
+            Case PNG_256COLORS
                 file_format = 75
                 file_bit = PALETTE_256COLOR
                 option_val = -1
-            Case 3
-                '           PNG_FULLCOLORS          75          24bit
+            Case PNG_FULLCOLORS
                 file_format = 75
                 file_bit = PALETTE_FULLCOLOR
                 option_val = -1
-            Case 4
-                '           JPG_QUALITY_PRIORITY    23          24bit
+            Case JPG_QUALITY_PRIORITY
                 file_format = 23
                 file_bit = PALETTE_FULLCOLOR
-                option_val = 2
-            Case 5
-                '           JPG_COMMP_STANDARD      23          24bit
+                option_val = COMMP_QUALITY_PRIORITY
+            Case JPG_COMMP_STANDARD
                 file_format = 23
                 file_bit = PALETTE_FULLCOLOR
-                option_val = 10
-            Case 6
-                '           JPG_COMMP_RATE_PRIORITY 23          24bit
+                option_val = COMMP_STANDARD
+            Case JPG_COMMP_RATE_PRIORITY
                 file_format = 23
                 file_bit = PALETTE_FULLCOLOR
-                option_val = 45
-            Case 7
-                '           BMP_2COLORS             6           2
+                option_val = COMMP_RATE_PRIORITY
+            Case BMP_2COLORS
                 file_format = 6
                 file_bit = PALETTE_2COLOR
                 option_val = -1
-            Case 8
-                '           BMP_16COLORS            6           16
+            Case BMP_16COLORS
                 file_format = 6
                 file_bit = PALETTE_16COLOR
                 option_val = -1
-            Case 9
-                '           BMP_256COLORS           6           256
+            Case BMP_256COLORS
                 file_format = 6
                 file_bit = PALETTE_256COLOR
                 option_val = -1
-            Case 10
-                '           BMP_FULLCOLORS          6           24bit
+            Case BMP_FULLCOLORS
                 file_format = 6
                 file_bit = PALETTE_FULLCOLOR
                 option_val = -1
@@ -1796,11 +1785,11 @@ ErrorHnd:
         retVal = False
         If Profile.Func.LogoRestrict = LogoRestrict.MultipleTwo Then
             If LdView.Bitmap > 0 Then
-                ChkVal = CLng(LdView.BitmapWidth Mod 2)
+                ChkVal = LdView.BitmapWidth Mod RESOLUTION_MULTIPLES_SIZE
                 If ChkVal > 0 Then
                     retVal = True
                 End If
-                ChkVal = CLng(LdView.BitmapHeight Mod 2)
+                ChkVal = LdView.BitmapHeight Mod RESOLUTION_MULTIPLES_SIZE
                 If ChkVal > 0 Then
                     retVal = True
                 End If
