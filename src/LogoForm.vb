@@ -105,8 +105,8 @@ Public Class LogoForm
     ''' </summary>
     Private Const RESOLUTION_MULTIPLES_SIZE As Integer = 2
 
-    Private Const CB_DST_0 As Short = CShort(&H20)
-    Private Const CB_OP_ADD As Short = CShort(&H300)
+    Private Const CB_DST_0 As Short = &H20
+    Private Const CB_OP_ADD As Short = &H300
 
     Public Structure SELECT_PICFILE_INFO
         Dim nFormat As Short        '画像ファイルのフォーマット番号
@@ -817,8 +817,8 @@ Err_Catch:
         param = New LogoActionEventArgs
         param.ImageFile = GetLogoFName()
         ' Width and height come from LdView, the loaded source, not from the file being sent.
-        param.BitmapWidth = CLng(LdView.BitmapWidth)
-        param.BitmapHeight = CLng(LdView.BitmapHeight)
+        param.BitmapWidth = LdView.BitmapWidth
+        param.BitmapHeight = LdView.BitmapHeight
         param.RunLengthEncoding = Profile.Func.UseLogoRunLengthEncoding
         '操作起動のイベント発生
         args = New VRTActionEventArgs
@@ -854,7 +854,7 @@ Err_Catch:
         End If
         LocalProc = True
 
-        param = New String(m_Resources.GetString("ViewHelpLogo"))
+        param = m_Resources.GetString("ViewHelpLogo")
         '操作起動のイベント発生
         args = New VRTActionEventArgs
         args.UserAction = VRTActionEventArgs.Action.ViewHelp
@@ -1319,9 +1319,7 @@ L_NonInterlace:
             ' file shorter than 1 byte counts as a failure.
             result = SaveImageFile(BMP_256COLORS, ext)
             If result >= 0 Then
-                Dim l As Long
-                l = GetImageFileSize(ext)
-                If l < 1 Then
+                If GetImageFileSize(ext) < 1 Then
                     result = -1
                 Else
                     Dim Ret As Integer
@@ -1647,8 +1645,8 @@ L0:
             ' Both sides are rounded up to an even size on a black 24-bit canvas. For 301 x 199
             ' the canvas is 302 x 200 and both margins are 1 \ 2 = 0, so the extra column and row
             ' sit at the right and bottom edges.
-            Work = CLng(LdView.BitmapWidth)
-            wImg = CLng(LdView.BitmapHeight)
+            Work = LdView.BitmapWidth
+            wImg = LdView.BitmapHeight
             WorkWidth = Work Mod RESOLUTION_MULTIPLES_SIZE
             If WorkWidth > 0 Then
                 WorkWidth = (Work \ RESOLUTION_MULTIPLES_SIZE) + 1
@@ -1660,8 +1658,8 @@ L0:
                 wImg = WorkHeight * RESOLUTION_MULTIPLES_SIZE
             End If
 
-            MarginX = (Work - CLng(LdView.BitmapWidth)) \ RESOLUTION_MULTIPLES_SIZE
-            MarginY = (wImg - CLng(LdView.BitmapHeight)) \ RESOLUTION_MULTIPLES_SIZE
+            MarginX = (Work - LdView.BitmapWidth) \ RESOLUTION_MULTIPLES_SIZE
+            MarginY = (wImg - LdView.BitmapHeight) \ RESOLUTION_MULTIPLES_SIZE
 
             LdWork1.CreateBitmap(Work, wImg, PALETTE_FULLCOLOR)
             LdWork1.Fill(RGB(0, 0, 0))
