@@ -1309,17 +1309,17 @@ L_NonInterlace:
 
     Private Function MakeTempImageFile(Optional ByVal JPGCommpStandard As Boolean = False) As Boolean
         Dim result As Integer
-        Dim ext As String
+        Dim fname As String
         Dim item As ComboItem
         Dim sts As Boolean = True
 
         If Profile.Func.UseLogoRunLengthEncoding Then
-            ext = LogoTempFName & ".bmp"
+            fname = LogoTempFName & ".bmp"
             ' Run-length mode always starts from a 256-colour BMP, whatever the combo shows. A
             ' file shorter than 1 byte counts as a failure.
-            result = SaveImageFile(BMP_256COLORS, ext)
+            result = SaveImageFile(BMP_256COLORS, fname)
             If result >= 0 Then
-                If GetImageFileSize(ext) < 1 Then
+                If GetImageFileSize(fname) < 1 Then
                     result = -1
                 Else
                     Dim Ret As Integer
@@ -1393,18 +1393,18 @@ L_NonInterlace:
             End If
             Select Case item.FormatType
                 Case GIF_256COLORS
-                    ext = LogoTempFName & ".gif"
-                    result = SaveImageFile(item.FormatType, ext)
+                    fname = LogoTempFName & ".gif"
+                    result = SaveImageFile(item.FormatType, fname)
                 Case PNG_256COLORS, PNG_FULLCOLORS
-                    ext = LogoTempFName & ".png"
-                    result = SaveImageFile(item.FormatType, ext)
+                    fname = LogoTempFName & ".png"
+                    result = SaveImageFile(item.FormatType, fname)
                 Case JPG_QUALITY_PRIORITY, _
                      JPG_COMMP_STANDARD, JPG_COMMP_RATE_PRIORITY
-                    ext = LogoTempFName & ".jpg"
-                    result = SaveImageFile(item.FormatType, ext)
+                    fname = LogoTempFName & ".jpg"
+                    result = SaveImageFile(item.FormatType, fname)
                 Case BMP_2COLORS, BMP_16COLORS, BMP_256COLORS, BMP_FULLCOLORS
-                    ext = LogoTempFName & ".bmp"
-                    result = SaveImageFile(item.FormatType, ext)
+                    fname = LogoTempFName & ".bmp"
+                    result = SaveImageFile(item.FormatType, fname)
                 Case Else
             End Select
         End If
@@ -1626,12 +1626,12 @@ L0:
 
         If IsMultipleResolutionLimit() Then
             '偶数解像度でなければならない場合
-            Dim wImg As Long
+            Dim CanvasHeight As Long
             Dim WorkWidth As Long
             Dim WorkHeight As Long
             Dim MarginX As Long
             Dim MarginY As Long
-            Dim Work As Long
+            Dim CanvasWidth As Long
             Dim Temp24bit As String = CommonLib.TempPathFname("Logo24Color.Temp.bmp")
 
             DeleteLogoTempFile(Temp24bit)
@@ -1645,28 +1645,28 @@ L0:
             ' Both sides are rounded up to an even size on a black 24-bit canvas. For 301 x 199
             ' the canvas is 302 x 200 and both margins are 1 \ 2 = 0, so the extra column and row
             ' sit at the right and bottom edges.
-            Work = LdView.BitmapWidth
-            wImg = LdView.BitmapHeight
-            WorkWidth = Work Mod RESOLUTION_MULTIPLES_SIZE
+            CanvasWidth = LdView.BitmapWidth
+            CanvasHeight = LdView.BitmapHeight
+            WorkWidth = CanvasWidth Mod RESOLUTION_MULTIPLES_SIZE
             If WorkWidth > 0 Then
-                WorkWidth = (Work \ RESOLUTION_MULTIPLES_SIZE) + 1
-                Work = WorkWidth * RESOLUTION_MULTIPLES_SIZE
+                WorkWidth = (CanvasWidth \ RESOLUTION_MULTIPLES_SIZE) + 1
+                CanvasWidth = WorkWidth * RESOLUTION_MULTIPLES_SIZE
             End If
-            WorkHeight = wImg Mod RESOLUTION_MULTIPLES_SIZE
+            WorkHeight = CanvasHeight Mod RESOLUTION_MULTIPLES_SIZE
             If WorkHeight > 0 Then
-                WorkHeight = (wImg \ RESOLUTION_MULTIPLES_SIZE) + 1
-                wImg = WorkHeight * RESOLUTION_MULTIPLES_SIZE
+                WorkHeight = (CanvasHeight \ RESOLUTION_MULTIPLES_SIZE) + 1
+                CanvasHeight = WorkHeight * RESOLUTION_MULTIPLES_SIZE
             End If
 
-            MarginX = (Work - LdView.BitmapWidth) \ RESOLUTION_MULTIPLES_SIZE
-            MarginY = (wImg - LdView.BitmapHeight) \ RESOLUTION_MULTIPLES_SIZE
+            MarginX = (CanvasWidth - LdView.BitmapWidth) \ RESOLUTION_MULTIPLES_SIZE
+            MarginY = (CanvasHeight - LdView.BitmapHeight) \ RESOLUTION_MULTIPLES_SIZE
 
-            LdWork1.CreateBitmap(Work, wImg, PALETTE_FULLCOLOR)
+            LdWork1.CreateBitmap(CanvasWidth, CanvasHeight, PALETTE_FULLCOLOR)
             LdWork1.Fill(RGB(0, 0, 0))
             ' Images below 24 bits go through a 24-bit BMP temp file (format 6) reloaded into
             ' LdWork2, so Combine always copies full-colour pixels onto the full-colour canvas.
             If LdView.InfoBits = PALETTE_FULLCOLOR Then
-                LdWork1.Combine(MarginX, MarginY, Work, wImg, _
+                LdWork1.Combine(MarginX, MarginY, CanvasWidth, CanvasHeight, _
                                 LdView.Bitmap, 0, 0, _
                                 CB_OP_ADD Or CB_DST_0)
             Else
@@ -1677,7 +1677,7 @@ L0:
                             0)
 
                 LdWork2.Load(Temp24bit, 0, 0, -1)
-                LdWork1.Combine(MarginX, MarginY, Work, wImg, _
+                LdWork1.Combine(MarginX, MarginY, CanvasWidth, CanvasHeight, _
                                 LdWork2.Bitmap, 0, 0, _
                                 CB_OP_ADD Or CB_DST_0)
             End If
