@@ -224,7 +224,7 @@ Public Class ProfileFunctions
         End Set
     End Property
 
-    '/// <summary>To press keys repaetedly.</summary>
+    '/// <summary>To press keys repeatedly.</summary>
     Private m_KeyRepeat As Boolean
     Public Property KeyRepeat() As Boolean
         Get
@@ -399,7 +399,7 @@ Public Class ProfileFunctions
         End Set
     End Property
 
-    '/// <summary>Supported Signature Type</summary>
+    '/// <summary>Logo resolution restriction</summary>
     Private m_LogoRestrict As Integer
     ''' <summary>
     ''' Holds a LogoRestrictVal code as a plain Integer, and the setter does no range check.
