@@ -10,10 +10,10 @@ Public Class LogoForm
     Inherits System.Windows.Forms.Form
 
     'ロゴ加工処理で発生する可能性のあるエラー
+    ''' <summary>
+    ''' LEAD error codes, matched against Err.Number in ImageFileView and SaveImageFile.
+    ''' </summary>
     Public Enum LEAD_ERROR
-        ''' <summary>
-        ''' LEAD error codes, matched against Err.Number in ImageFileView and SaveImageFile.
-        ''' </summary>
         LERR_FAILURE = 20000 ' failed to perform general types of functions
         LERR_NO_MEMORY = 20001   ' failed to allocate memory for cell objects
         LERR_NO_BITMAP = 20002   ' failed since no image loaded
@@ -1142,7 +1142,7 @@ Err_Catch:
 
         ' sts starts True, so an unreadable file counts as interlaced and forces conversion. Only
         ' a zero interlace byte returns False.
-        On Error GoTo L_NonInterlace
+        On Error GoTo L_ReadError
         sts = True
         ' File number 1 is shared by CheckInterlacePng, CheckInterlaceGif and SkipSblkLength, so
         ' none of them may run while another holds it open.
@@ -1159,7 +1159,7 @@ Err_Catch:
         End If
         Return sts
 
-L_NonInterlace:
+L_ReadError:
         FileClose(1)
         Return sts
     End Function
